@@ -229,12 +229,12 @@ Public Class LinkNode
                 ' The merge-rights checks must come after the access flag is read at 219.
                 ' Otherwise the flag read from the buffer would overwrite the "X".
                 If result.holdMasterFileID = "PG03" Then
-                    If USERSEC_PG02xx.SingleCanMergeTransactions = False Then
+                    If UserSecurityManager.USERSEC_PG02xx.SingleCanMergeTransactions = False Then
                         result.holdAccessFlag = "X"
                     End If
                 End If
                 If result.holdMasterFileID = "PG04" Then
-                    If USERSEC_PG02xx.CrossCanMergeTransactions = False Then
+                    If UserSecurityManager.USERSEC_PG02xx.CrossCanMergeTransactions = False Then
                         result.holdAccessFlag = "X"
                     End If
                 End If

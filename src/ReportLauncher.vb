@@ -233,6 +233,31 @@ Public Class ReportLauncher
     End Function
 
 
+    ''' <summary>
+    ''' Shows the form for the request's report: one form a report, so an open one is brought
+    ''' forward. Returns the form, or Nothing when the report has none.
+    ''' </summary>
+    Public Shared Function LaunchReport(ByVal sender As Object,
+                                        ByVal refNode As LinkNode,
+                                        ByVal RReq As ReportRequest) As VirtualReportForm
+        ' Requests are matched with their own = (same report name), not by the dictionary's hash.
+        For Each launched As KeyValuePair(Of ReportRequest, VirtualReportForm) In CurrLaunchedReportsDictionary
+            If launched.Key = RReq Then
+                launched.Value.WindowState = FormWindowState.Normal
+                launched.Value.Activate()
+                Return launched.Value
+            End If
+        Next
+
+        Dim ZF As VirtualReportForm = GetReportForm(sender, refNode, RReq)
+        If ZF Is Nothing Then Return Nothing
+        CurrLaunchedReportsDictionary.Add(RReq, ZF)
+        AddHandler ZF.FormClosed, Sub() CurrLaunchedReportsDictionary.Remove(RReq)
+        ZF.ShowForm(sender)
+        Return ZF
+    End Function
+
+
     Public Shared Function GetReportForm(ByVal sender As Object,
                                    ByVal refNode As LinkNode,
                                    ByVal RReq As ReportRequest) As VirtualReportForm

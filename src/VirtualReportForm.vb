@@ -15,12 +15,12 @@ Partial Public MustInherit Class VirtualReportForm
 
 #Region "Events"
 
-    Public Shadows Event DataFormShown As IDataForm.DataFormShownEventHandler
-    Public Shadows Event DataFormClosing As IDataForm.DataFormClosingEventHandler
-    Public Shadows Event DataFormClosed As IDataForm.DataFormClosedEventHandler
-    Public Event DataObjectDirty As IDataForm.DataObjectDirtyEventHandler
-    Public Event DataObjectChanged As IDataForm.DataObjectChangedEventHandler
-    Public Event FormModeChanged As IDataForm.FormModeChangedEventHandler
+    Public Shadows Event DataFormShown As IDataForm.DataFormShownEventHandler Implements IDataForm.DataFormShown
+    Public Shadows Event DataFormClosing As IDataForm.DataFormClosingEventHandler Implements IDataForm.DataFormClosing
+    Public Shadows Event DataFormClosed As IDataForm.DataFormClosedEventHandler Implements IDataForm.DataFormClosed
+    Public Event DataObjectDirty As IDataForm.DataObjectDirtyEventHandler Implements IDataForm.DataObjectDirty
+    Public Event DataObjectChanged As IDataForm.DataObjectChangedEventHandler Implements IDataForm.DataObjectChanged
+    Public Event FormModeChanged As IDataForm.FormModeChangedEventHandler Implements IDataForm.FormModeChanged
 
 #End Region
 

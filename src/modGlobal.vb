@@ -1,8 +1,8 @@
 Option Explicit On
-Imports QSSSystem.Databases
-Imports QSSSystem.GUI.Controls
-Imports QSSSystem.QSSNetBase
-Imports QSSSystem.GUI.Controls.QSSAccountClass
+Imports TELTANORSystem.Databases
+Imports TELTANORSystem.GUI.Controls
+Imports TELTANORSystem.TELTANORNetBase
+Imports TELTANORSystem.GUI.Controls.TELTANORAccountClass
 
 Module modGlobal
 
@@ -101,7 +101,7 @@ Module modGlobal
         End Try
     End Sub
 
-    Friend Function GetObjectPartOfAccountClass(ByVal theAccountClassNumber As String, ByVal theDist As QSSSystem.Databases.GLDSYS.DISTRICT) As String
+    Friend Function GetObjectPartOfAccountClass(ByVal theAccountClassNumber As String, ByVal theDist As TELTANORSystem.Databases.GLDSYS.DISTRICT) As String
 
         'if no acct passed or object location not valid for any reason, exit with vbnullstring
         If String.IsNullOrEmpty(theAccountClassNumber.Trim) Then Return Nothing
@@ -127,7 +127,7 @@ Module modGlobal
         Return objectNumber
 
     End Function
-    Friend Function GetFundPartOfAccountClass(ByVal theAccountClassNumber As String, ByVal theDist As QSSSystem.Databases.GLDSYS.DISTRICT) As String
+    Friend Function GetFundPartOfAccountClass(ByVal theAccountClassNumber As String, ByVal theDist As TELTANORSystem.Databases.GLDSYS.DISTRICT) As String
 
         'if no acct passed or fund location not valid for any reason, exit with vbnullstring
         If String.IsNullOrEmpty(theAccountClassNumber.Trim) Then Return Nothing
@@ -172,7 +172,7 @@ Module modGlobal
     ''' gives 25. The comparison assumes YrNo holds the same two-digit year. If APPDateCurFY is not
     ''' loaded yet, its end month is 1, so every month after January counts as next year.
     ''' </summary>
-    Friend Function GetDefaultDate(ByRef CurrentDistRecord As QSSSystem.Databases.GLDSYS.DISTRICT) As Date
+    Friend Function GetDefaultDate(ByRef CurrentDistRecord As TELTANORSystem.Databases.GLDSYS.DISTRICT) As Date
 
         Dim Month As Integer = CInt(Now.ToString("MM"))
         Dim Year As Integer = CInt(Now.ToString("yy"))
@@ -222,7 +222,7 @@ Module modGlobal
     ''' accept index AcNoFields. Empty fields are preset to spaces here, while SetUpAccountLookup
     ''' presets "?". Setup runs after every field property is set.
     ''' </summary>
-    Friend Sub SetupGridAcct(ByRef Grid As QSSSystem.GUI.Controls.QSSGridNET)
+    Friend Sub SetupGridAcct(ByRef Grid As TELTANORSystem.GUI.Controls.TELTANORGridNET)
 
 
         Grid.GlobalAccountClass.ClearAcctInfo()
@@ -264,23 +264,23 @@ Module modGlobal
         Contrls = getAllControlsOnForm(theForm)
 
         For Each ctrl As Control In Contrls
-            If ctrl.GetType Is GetType(QSSCheckBox) Then
-                CType(ctrl, QSSCheckBox).Checked = False
-            ElseIf ctrl.GetType Is GetType(QSSComboBox) Then
+            If ctrl.GetType Is GetType(TELTANORCheckBox) Then
+                CType(ctrl, TELTANORCheckBox).Checked = False
+            ElseIf ctrl.GetType Is GetType(TELTANORComboBox) Then
                 Try
-                    CType(ctrl, QSSComboBox).SelectedIndex = 0
+                    CType(ctrl, TELTANORComboBox).SelectedIndex = 0
                 Catch ex As Exception
 
                 End Try
 
-            ElseIf ctrl.GetType Is GetType(QSSDateTimePicker2) Then
-                CType(ctrl, QSSDateTimePicker2).ClearDate()
-            ElseIf ctrl.GetType Is GetType(QSSTextBox) Then
-                CType(ctrl, QSSTextBox).Clear()
-            ElseIf ctrl.GetType Is GetType(QSSMaskedTextBoxEditingControl) Then
-                CType(ctrl, QSSMaskedTextBoxEditingControl).Clear()
-            ElseIf ctrl.GetType Is GetType(QSSMoneyTextBoxControl) Then
-                CType(ctrl, QSSMoneyTextBoxControl).Clear()
+            ElseIf ctrl.GetType Is GetType(TELTANORDateTimePicker2) Then
+                CType(ctrl, TELTANORDateTimePicker2).ClearDate()
+            ElseIf ctrl.GetType Is GetType(TELTANORTextBox) Then
+                CType(ctrl, TELTANORTextBox).Clear()
+            ElseIf ctrl.GetType Is GetType(TELTANORMaskedTextBoxEditingControl) Then
+                CType(ctrl, TELTANORMaskedTextBoxEditingControl).Clear()
+            ElseIf ctrl.GetType Is GetType(TELTANORMoneyTextBoxControl) Then
+                CType(ctrl, TELTANORMoneyTextBoxControl).Clear()
             End If
 
         Next
@@ -294,23 +294,23 @@ Module modGlobal
         Contrls = getAllControlsOnContainer(container, True)
 
         For Each ctrl As Control In Contrls
-            If ctrl.GetType Is GetType(QSSCheckBox) Then
-                CType(ctrl, QSSCheckBox).Checked = False
-            ElseIf ctrl.GetType Is GetType(QSSComboBox) Then
+            If ctrl.GetType Is GetType(TELTANORCheckBox) Then
+                CType(ctrl, TELTANORCheckBox).Checked = False
+            ElseIf ctrl.GetType Is GetType(TELTANORComboBox) Then
                 Try
-                    CType(ctrl, QSSComboBox).SelectedIndex = 0
+                    CType(ctrl, TELTANORComboBox).SelectedIndex = 0
                 Catch ex As Exception
 
                 End Try
 
-            ElseIf ctrl.GetType Is GetType(QSSDateTimePicker2) Then
-                CType(ctrl, QSSDateTimePicker2).ClearDate()
-            ElseIf ctrl.GetType Is GetType(QSSTextBox) Then
-                CType(ctrl, QSSTextBox).Clear()
-            ElseIf ctrl.GetType Is GetType(QSSMaskedTextBoxEditingControl) Then
-                CType(ctrl, QSSMaskedTextBoxEditingControl).Clear()
-            ElseIf ctrl.GetType Is GetType(QSSMoneyTextBoxControl) Then
-                CType(ctrl, QSSMoneyTextBoxControl).Clear()
+            ElseIf ctrl.GetType Is GetType(TELTANORDateTimePicker2) Then
+                CType(ctrl, TELTANORDateTimePicker2).ClearDate()
+            ElseIf ctrl.GetType Is GetType(TELTANORTextBox) Then
+                CType(ctrl, TELTANORTextBox).Clear()
+            ElseIf ctrl.GetType Is GetType(TELTANORMaskedTextBoxEditingControl) Then
+                CType(ctrl, TELTANORMaskedTextBoxEditingControl).Clear()
+            ElseIf ctrl.GetType Is GetType(TELTANORMoneyTextBoxControl) Then
+                CType(ctrl, TELTANORMoneyTextBoxControl).Clear()
             End If
 
         Next
@@ -359,7 +359,7 @@ Module modGlobal
     ''' Any date at or before ZERO_DATE gives "00000000", keeping the 8-character width.
     ''' </summary>
     Friend Function getCCYYMMDDStringFromDate(ByVal theDate As Date) As String
-        If theDate <= QSSDateTimePicker2.ZERO_DATE Then
+        If theDate <= TELTANORDateTimePicker2.ZERO_DATE Then
             Return (New String("0"c, 8))
         Else
             Return theDate.ToString("yyyyMMdd")
@@ -372,7 +372,7 @@ Module modGlobal
 
         Try
 
-            theFullYear = QSSSystem.QSSNetBase.CoreRoutines.getFullYear(value)
+            theFullYear = TELTANORSystem.TELTANORNetBase.CoreRoutines.getFullYear(value)
 
         Catch ex As Exception
 
@@ -460,7 +460,7 @@ Module modGlobal
 
         Dim retVal As Boolean = False
 
-        If myDate = #12/31/1899# Or myDate = #1/1/0001# Or myDate = QSSDateTimePicker2.ZERO_DATE Then
+        If myDate = #12/31/1899# Or myDate = #1/1/0001# Or myDate = TELTANORDateTimePicker2.ZERO_DATE Then
             retVal = True
         Else
             retVal = False
@@ -628,7 +628,7 @@ Module modGlobal
     End Function
 
     Friend Sub SetFormDisplayStatus(ByVal theForm As Form, ByVal theMessage As String)
-        QSSSystem.QSSNetBase.QSSStatusStripManager.setStatusMessage(theForm, theMessage)
+        TELTANORSystem.TELTANORNetBase.TELTANORStatusStripManager.setStatusMessage(theForm, theMessage)
     End Sub
 
     ''' <summary>
@@ -668,7 +668,7 @@ Module modGlobal
     ''' The "?" preset matches AllowQuestionMark. With booTopCombo the account title is also shown
     ''' on the combo's label.
     ''' </summary>
-    Friend Sub SetUpAccountLookup(ByVal theCombo As QSSAccountClass, ByVal booTopCombo As Boolean)
+    Friend Sub SetUpAccountLookup(ByVal theCombo As TELTANORAccountClass, ByVal booTopCombo As Boolean)
         Dim intFieldLoop As Integer
         Dim default_acct As String
 
@@ -682,7 +682,7 @@ Module modGlobal
 
         If booTopCombo = True Then
             theCombo.AcctTitle = EntryPoint.DistrictRecord(EntryPoint.MainForm.CurrentDistrict, EntryPoint.MainForm.CurrentYear).AcctTitle
-            CType(theCombo, QSSComboBox).AssociateLabelText = EntryPoint.DistrictRecord(EntryPoint.MainForm.CurrentDistrict, EntryPoint.MainForm.CurrentYear).AcctTitle
+            CType(theCombo, TELTANORComboBox).AssociateLabelText = EntryPoint.DistrictRecord(EntryPoint.MainForm.CurrentDistrict, EntryPoint.MainForm.CurrentYear).AcctTitle
         End If
         theCombo.FldCount = EntryPoint.DistrictRecord(EntryPoint.MainForm.CurrentDistrict, EntryPoint.MainForm.CurrentYear).AcNoFields
 
@@ -711,7 +711,7 @@ Module modGlobal
     ''' Example DataName: district 5, user year 24 gives "AccountEntryList0524". An exception leaves
     ''' actin only partly set up.
     ''' </summary>
-    Friend Sub SetUpAccountDataEntry(ByRef actin As QSSSystem.GUI.Controls.QSSAccountClass, ByVal Districtin As QSSSystem.Databases.GLDSYS.DISTRICT)
+    Friend Sub SetUpAccountDataEntry(ByRef actin As TELTANORSystem.GUI.Controls.TELTANORAccountClass, ByVal Districtin As TELTANORSystem.Databases.GLDSYS.DISTRICT)
 
         Try
             Dim fldloop As Integer
@@ -730,7 +730,7 @@ Module modGlobal
             actin.AllowLookUp = False
             actin.DataName = "AccountEntryList" & _
                 String.Format("{0:00}", CInt(Districtin.No)) & _
-                String.Format("{0:00}", CInt(QSSSystem.QSSNetBase.QSSClass.UserYear))
+                String.Format("{0:00}", CInt(TELTANORSystem.TELTANORNetBase.TELTANORClass.UserYear))
             actin.Setup()
 
         Catch ex As Exception
@@ -843,9 +843,9 @@ Module modGlobal
     ''' Example: A,B,C plus D becomes D,A,B,C. The MRU list is updated even when the account was
     ''' already in the combo.
     ''' </summary>
-    Friend Sub AddAccountToAccountClassCombo(ByRef qac As QSSAccountClass, _
+    Friend Sub AddAccountToAccountClassCombo(ByRef qac As TELTANORAccountClass, _
                                              ByVal acct As String, _
-                                             ByRef DistRecord As QSSSystem.Databases.GLDSYS.DISTRICT)
+                                             ByRef DistRecord As TELTANORSystem.Databases.GLDSYS.DISTRICT)
 
         If Trim(acct) = "" Then
             Return
@@ -853,10 +853,10 @@ Module modGlobal
 
         Dim acctInList As Boolean
         Dim formattedAcct As String
-        Dim tempacct As QSSAccountClass
+        Dim tempacct As TELTANORAccountClass
 
         Try
-            tempacct = New QSSAccountClass
+            tempacct = New TELTANORAccountClass
             SetUpAccountDataEntry(tempacct, DistRecord)
             tempacct.SetAccountText = acct
             formattedAcct = tempacct.GetAccountText(AcctLayout.LongAccount)
@@ -864,8 +864,8 @@ Module modGlobal
             Dim listIndex As Integer = 0
             For listIndex = 0 To qac.Items.Count - 1
                 Dim itm As Object = qac.Items(listIndex)
-                If TypeOf (itm) Is SharedClasses.QSSListItem Then
-                    Dim qli As SharedClasses.QSSListItem = CType(itm, SharedClasses.QSSListItem)
+                If TypeOf (itm) Is SharedClasses.TELTANORListItem Then
+                    Dim qli As SharedClasses.TELTANORListItem = CType(itm, SharedClasses.TELTANORListItem)
                     If qli.ListItemObject.ToString = acct OrElse qli.ListItemObject.ToString = formattedAcct Then
                         acctInList = True
                         Exit For
@@ -878,10 +878,10 @@ Module modGlobal
                 qac.AddItem(formattedAcct)
 
                 'move new account to top of acct combo
-                Dim firstItm As SharedClasses.QSSListItem = TryCast(qac.Items(qac.Items.Count - 1), SharedClasses.QSSListItem)
+                Dim firstItm As SharedClasses.TELTANORListItem = TryCast(qac.Items(qac.Items.Count - 1), SharedClasses.TELTANORListItem)
 
                 For i As Integer = qac.Items.Count - 1 To 1 Step -1
-                    Dim itm As SharedClasses.QSSListItem = TryCast(qac.Items(i - 1), SharedClasses.QSSListItem)
+                    Dim itm As SharedClasses.TELTANORListItem = TryCast(qac.Items(i - 1), SharedClasses.TELTANORListItem)
                     qac.Items(i) = itm
                 Next
 
@@ -914,7 +914,7 @@ Module modGlobal
     ''' <summary>
     ''' Same most-recent-first rule as AddAccountToAccountClassCombo, without touching a combo.
     ''' </summary>
-    Friend Sub AddAccountToGlobalAccountList(ByVal acct As String, ByRef DistRecord As QSSSystem.Databases.GLDSYS.DISTRICT)
+    Friend Sub AddAccountToGlobalAccountList(ByVal acct As String, ByRef DistRecord As TELTANORSystem.Databases.GLDSYS.DISTRICT)
 
         Try
 
@@ -923,9 +923,9 @@ Module modGlobal
             End If
 
 
-            Dim tempacct As QSSAccountClass
+            Dim tempacct As TELTANORAccountClass
 
-            tempacct = New QSSAccountClass
+            tempacct = New TELTANORAccountClass
             SetUpAccountDataEntry(tempacct, DistRecord)
             tempacct.SetAccountText = acct
 
@@ -954,7 +954,7 @@ Module modGlobal
     ''' <summary>
     ''' ToArray hands LoadList a copy, in most-recent-first order.
     ''' </summary>
-    Friend Sub InitialLoadOfAccountClass(ByRef qac As QSSAccountClass)
+    Friend Sub InitialLoadOfAccountClass(ByRef qac As TELTANORAccountClass)
 
         Try
 
@@ -973,8 +973,8 @@ Module modGlobal
 
     End Sub
 
-    Friend Sub LoadGridAccountClass(ByRef acctClassCtrl As QSSAccountClass)
-        Dim tempacct2 As QSSAccountClass
+    Friend Sub LoadGridAccountClass(ByRef acctClassCtrl As TELTANORAccountClass)
+        Dim tempacct2 As TELTANORAccountClass
 
         Try
 
