@@ -21,13 +21,18 @@ Public Module RunningProgram
             ui.IsBackground = True
             ui.Start()
             Dim waited As Integer = 0
-            While Not (EntryPoint.MainForm IsNot Nothing AndAlso EntryPoint.MainForm.IsHandleCreated AndAlso OnUi(Function() EntryPoint.MainForm.Visible AndAlso EntryPoint.MainForm.treeAP.Nodes.Count > 0))
+            While Not (EntryPoint.MainForm IsNot Nothing AndAlso EntryPoint.MainForm.IsHandleCreated AndAlso OnUi(Function() Shown()))
                 Thread.Sleep(100)
                 waited += 100
                 If waited > 60000 Then Throw New TimeoutException("The main window did not open")
             End While
         End SyncLock
     End Sub
+
+    ''' <summary>The main window has been shown: frmMain_Shown closed the wait form.</summary>
+    Private Function Shown() As Boolean
+        Return EntryPoint.MainForm.Visible AndAlso Not Application.OpenForms.OfType(Of frmWait)().Any()
+    End Function
 
     ''' <summary>Runs the function on the program's UI thread.</summary>
     Public Function OnUi(Of T)(ByVal work As Func(Of T)) As T
