@@ -11,6 +11,8 @@ Public NotInheritable Class ExternalReportRequestManager
         Dim request As ReportRequest = ReportRequest.Parse(args)
         If request Is Nothing OrElse String.IsNullOrEmpty(request.RepName) Then Return False
 
+        ' The report runs instead of the main window, so the wait form goes as frmMain_Shown closes it.
+        frmWait.Close()
         Dim reportForm As VirtualReportForm = ReportLauncher.LaunchReport(Nothing, Nothing, request)
         If reportForm IsNot Nothing Then Application.Run(reportForm)
         Return True

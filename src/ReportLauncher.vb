@@ -124,7 +124,6 @@ Public Class ReportLauncher
                                         .ErrMsg = strInfo
                                     End With
                                     EntryPoint.IsProcessing = False
-                                    End
 
                             End Select
                     End Select
@@ -270,6 +269,7 @@ Public Class ReportLauncher
 
         Select Case RReq.RepName.ToUpper
             Case "TP0100"
+                ZF = New frmTP0100(sender, refNode, RReq)
             Case Else
 
         End Select

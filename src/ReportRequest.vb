@@ -1,5 +1,7 @@
+Imports TELTANORSystem.TELTANORNetBase
 Public Class ReportRequest
     Implements IEquatable(Of ReportRequest)
+    Implements IReportRequestParms
     Private Shared _instanceCount As Int32 ' the instance counter
     Private holdCaller As Object
     Private holdIsExternal As Boolean
@@ -218,6 +220,19 @@ Public Class ReportRequest
         InstanceCount = InstanceCount + 1
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' The job request sent to the job sequencer, each field left-aligned in its columns:
+    ''' Group 1-8, ModID 9-16, RepName 17-26, Source 27-36, InputFile 37-66, RepDescription 67-116.
+    ''' </summary>
+    Public Overrides Function ToString() As String Implements IReportRequestParms.ToString
+        Return CoreRoutines.GetFixedLengthString(Group, 8, " "c, True) &
+               CoreRoutines.GetFixedLengthString(ModID, 8, " "c, True) &
+               CoreRoutines.GetFixedLengthString(RepName, 10, " "c, True) &
+               CoreRoutines.GetFixedLengthString(Source, 10, " "c, True) &
+               CoreRoutines.GetFixedLengthString(InputFile, 30, " "c, True) &
+               CoreRoutines.GetFixedLengthString(RepDescription, 50, " "c, True)
+    End Function
 
     ' define our own equality members
     Overloads Function Equals(ByVal other As ReportRequest) As Boolean _

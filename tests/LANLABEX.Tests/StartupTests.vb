@@ -10,8 +10,8 @@ Public Class StartupTests
     Public Sub MainOpensTheMainWindowWithTheSampleDistrictAndMenu()
         Start()
 
-        Assert.Equal("Payroll Transfers - 05 - SAMPLE UNIFIED SCHOOL DISTRICT", OnUi(Function() EntryPoint.MainForm.Text))
-        Assert.Equal("Application initialized", StatusText())
+        Assert.Equal("Payroll Transfers - 05 - SAMPLE UNIFIED SCHOOL DISTRICT", OpeningCaption)
+        Assert.Equal("Application initialized", OpeningStatus)
         ' Three levels, groups before files, the "O" node omitted and the empty Utilities group removed.
         Assert.Equal("Transfers(Single Fund Transfers,Cross Fund Transfers,Restricted Single Fund Transfers,Benefit Transfers," &
                      "Merge Transfers(Single Fund Merge,Cross Fund Merge))," &
