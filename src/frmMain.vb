@@ -143,7 +143,18 @@ Public Class frmMain
     End Sub
 
     Private Sub mnuUserSecurity_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUserSecurity.Click
-
+        ' Each USERSEC id with the buffer its class holds. USERSEC_CHGDIS keeps only the CHGDIS1 reply.
+        Dim sb As New StringBuilder
+        sb.AppendLine(UserSecurityManager.USERSEC_PG02xx.SingleFundUsersecID & ": " & UserSecurityManager.USERSEC_PG02xx.SingleFundBuffer)
+        sb.AppendLine(UserSecurityManager.USERSEC_PG02xx.CrossFundUsersecID & ": " & UserSecurityManager.USERSEC_PG02xx.CrossFundBuffer)
+        sb.AppendLine(UserSecurityManager.USERSEC_GLNOTExx.SingleFundUsersecID & ": " & UserSecurityManager.USERSEC_GLNOTExx.SingleFundBuffer)
+        sb.AppendLine(UserSecurityManager.USERSEC_GLNOTExx.CrossFundUsersecID & ": " & UserSecurityManager.USERSEC_GLNOTExx.CrossFundBuffer)
+        sb.AppendLine("CHGDIS1: " & UserSecurityManager.USERSEC_CHGDIS.Buffer)
+        sb.AppendLine(UserSecurityManager.USERSEC_ATUPDT.UsersecID & ": " & UserSecurityManager.USERSEC_ATUPDT.Buffer)
+        sb.AppendLine(UserSecurityManager.USERSEC_GETEMX.UsersecID & ": " & UserSecurityManager.USERSEC_GETEMX.Buffer)
+        sb.AppendLine(UserSecurityManager.USERSEC_PGUPDT.UsersecID & ": " & UserSecurityManager.USERSEC_PGUPDT.Buffer)
+        sb.AppendLine(UserSecurityManager.USERSEC_TPRQST.UsersecID & ": " & UserSecurityManager.USERSEC_TPRQST.Buffer)
+        MsgBox(sb.ToString(), MsgBoxStyle.Information, "User Security")
     End Sub
     Private Sub tsmAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsmAbout.Click
         Call ShowAbout()
@@ -800,7 +811,6 @@ removeemptygroups:
                                           ByVal progress As Integer, _
                                           ByVal MSG As String)
 
-        AddHandler GLSSCB.CloseProgress, AddressOf CloseProgressInStatusBar
         ssManager.setProgress(progress)
     End Sub
 
@@ -811,12 +821,14 @@ removeemptygroups:
     Private Sub StartProgressInStatusBar(ByVal sender As Object)
         RemoveHandler GLSSCB.StartProgress, AddressOf StartProgressInStatusBar
         AddHandler GLSSCB.Progress, AddressOf UpdateProgressinStatusBar
+        AddHandler GLSSCB.CloseProgress, AddressOf CloseProgressInStatusBar
         ssManager.ProgressbarPanel.Visible = True
     End Sub
 
     Private Sub CloseProgressInStatusBar(ByVal sender As Object)
         ' Restore the progress bar / status bar
         RemoveHandler GLSSCB.Progress, AddressOf UpdateProgressinStatusBar
+        RemoveHandler GLSSCB.CloseProgress, AddressOf CloseProgressInStatusBar
         AddHandler GLSSCB.StartProgress, AddressOf StartProgressInStatusBar
         ssManager.ProgressbarPanel.Visible = False
     End Sub

@@ -64,7 +64,9 @@ Namespace TELTANORNetBase
         Public Shared Sub PrintForm(ByVal form As Form, ByVal b1 As Boolean, ByVal b2 As Boolean)
             Dim file As String = Path.Combine(Path.GetTempPath(), String.Format("{0}-{1:yyyyMMddHHmmss}.png", form.Name, Now))
             Using picture As New Bitmap(form.Width, form.Height)
-                form.DrawToBitmap(picture, New Rectangle(0, 0, form.Width, form.Height))
+                Using screen As Graphics = Graphics.FromImage(picture)
+                    screen.CopyFromScreen(form.Location, Point.Empty, form.Size)
+                End Using
                 picture.Save(file, Imaging.ImageFormat.Png)
             End Using
             MsgBox("There is no printer here. The form's picture was saved to " & file, MsgBoxStyle.Information, "Print Screen")

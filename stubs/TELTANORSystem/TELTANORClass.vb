@@ -54,9 +54,26 @@ Namespace TELTANORNetBase
 
     End Class
 
-    ''' <summary>The control centre: it keeps what is registered with it.</summary>
+    ''' <summary>
+    ''' The control centre: it keeps what is registered with it. When the file qcc-terminate.txt
+    ''' appears in the data folder, it asks the registered terminator to end the application, with
+    ''' the file's text as the reason.
+    ''' </summary>
     Friend Module StandInQCC
         Friend Registered As Boolean
+        Private WithEvents watch As Timer
+
+        Friend Sub StartWatching()
+            watch = New Timer With {.Interval = 1000, .Enabled = True}
+        End Sub
+
+        Private Sub watch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles watch.Tick
+            Dim file As String = StandInData.DataFile("qcc-terminate.txt")
+            If Not Registered OrElse TELTANORGlobal.Terminator Is Nothing OrElse Not System.IO.File.Exists(file) Then Return
+            Dim reason As String = System.IO.File.ReadAllText(file)
+            System.IO.File.Delete(file)
+            TELTANORGlobal.Terminator.TerminateApplication(Nothing, reason)
+        End Sub
     End Module
 
 End Namespace

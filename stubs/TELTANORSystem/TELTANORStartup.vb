@@ -20,6 +20,7 @@ Namespace TELTANORNetBase
 
         Public Sub SetupQCC()
             StandInQCC.Registered = True
+            StandInQCC.StartWatching()
         End Sub
 
         ''' <summary>Opens the primary socket with the callbacks registered now.</summary>
