@@ -18,7 +18,7 @@ Public Module RunningProgram
         SyncLock GetType(RunningProgram)
             If DataFolder IsNot Nothing Then Return
             DataFolder = Path.Combine(Path.GetTempPath(), "lanlabex-tests-" & Guid.NewGuid().ToString("N"))
-            My.Computer.FileSystem.CopyDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data"), DataFolder)
+            My.Computer.FileSystem.CopyDirectory(Path.Combine(Path.GetDirectoryName(GetType(RunningProgram).Assembly.Location), "data"), DataFolder)
             Environment.SetEnvironmentVariable("LANLABEX_DATA", DataFolder)
             Dim ui As New Thread(Sub() EntryPoint.main(New String() {}))
             ui.SetApartmentState(ApartmentState.STA)
