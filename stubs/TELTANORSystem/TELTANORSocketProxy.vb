@@ -25,21 +25,16 @@ Namespace TELTANORNetBase
         Public Property TaskInfo As ServerTaskInfo
         Public Property CommandInfo As ServerCommandInfo
         Public Property ServerDataType As String = StandInData.Config("ServerDataType", "MPE")
-        Public ReadOnly Property SocketName As String
-        Public ReadOnly Property Server As String
-        Public ReadOnly Property Port As String
 
-        Friend Sub New(ByVal name As String, ByVal task As ServerTaskInfo, ByVal serverName As String, ByVal serverPort As String, ByVal callBack As ISocketCallback, ByVal statusCallBack As IServerStatus)
-            SocketName = name
+        ''' <summary>Bound to the callbacks it is made with; there is no connection to open.</summary>
+        Friend Sub New(ByVal task As ServerTaskInfo, ByVal callBack As ISocketCallback, ByVal statusCallBack As IServerStatus)
             TaskInfo = task
-            Server = serverName
-            Port = serverPort
             holdCallBack = callBack
             holdStatusCallBack = statusCallBack
         End Sub
 
         Public Shared Function GetAdditionalSocket(ByVal name As String, ByVal task As ServerTaskInfo, ByVal serverName As String, ByVal serverPort As String, ByVal callBack As ISocketCallback) As TELTANORSocketProxy
-            Return New TELTANORSocketProxy(name, task, serverName, serverPort, callBack, TELTANORGlobal.StatusCallBack)
+            Return New TELTANORSocketProxy(task, callBack, TELTANORGlobal.StatusCallBack)
         End Function
 
         Public Sub SendCommand(ByVal command As ServerCommandInfo)

@@ -25,12 +25,7 @@ Namespace TELTANORNetBase
 
         ''' <summary>Opens the primary socket with the callbacks registered now.</summary>
         Public Sub SetupComms(ByVal task As ServerTaskInfo, ByVal app As String, ByVal moduleName As String)
-            Dim port As String = Nothing
-            TELTANORGlobal.CmdLineDictionary.TryGetValue("PORT", port)
-            holdClientSocket = New TELTANORSocketProxy("CLIENTSOCKET", task,
-                TELTANORClass.GetServerIPFromModuleName(app, moduleName, TELTANORClass.Server),
-                TELTANORClass.GetServerPortFromModuleName(app, moduleName, port),
-                TELTANORGlobal.SocketCallBack, TELTANORGlobal.StatusCallBack)
+            holdClientSocket = New TELTANORSocketProxy(task, TELTANORGlobal.SocketCallBack, TELTANORGlobal.StatusCallBack)
         End Sub
 
         Public Sub GetSettings(ByVal user As String, ByVal app As String, ByVal section As String, ByVal task As String, ByVal parms As Object, ByVal b1 As Boolean, ByVal b2 As Boolean)
