@@ -49,7 +49,6 @@ Namespace TELTANORNetBase
         Public Shared Sub TELTANORCloseQCC()
             mainForm = Nothing
             TELTANORGlobal.Terminator = Nothing
-            StandInQCC.Registered = False
         End Sub
 
     End Class
@@ -60,7 +59,6 @@ Namespace TELTANORNetBase
     ''' the file's text as the reason.
     ''' </summary>
     Friend Module StandInQCC
-        Friend Registered As Boolean
         Private WithEvents watch As Timer
 
         Friend Sub StartWatching()
@@ -69,7 +67,7 @@ Namespace TELTANORNetBase
 
         Private Sub watch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles watch.Tick
             Dim file As String = StandInData.DataFile("qcc-terminate.txt")
-            If Not Registered OrElse TELTANORGlobal.Terminator Is Nothing OrElse Not System.IO.File.Exists(file) Then Return
+            If TELTANORGlobal.Terminator Is Nothing OrElse Not System.IO.File.Exists(file) Then Return
             Dim reason As String = System.IO.File.ReadAllText(file)
             System.IO.File.Delete(file)
             TELTANORGlobal.Terminator.TerminateApplication(Nothing, reason)

@@ -19,7 +19,6 @@ Namespace TELTANORNetBase
         End Sub
 
         Public Sub SetupQCC()
-            StandInQCC.Registered = True
             StandInQCC.StartWatching()
         End Sub
 
