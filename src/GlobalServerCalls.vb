@@ -579,10 +579,14 @@ Public NotInheritable Class GlobalServerCalls
         Dim strRecords() As String = EntryPoint.GLSCB.Records         ' this array contains the unaltered and complete listing (unsplit) of the records returned
         Dim strFinalRecords() As String                                                                     ' this array will contain the final listing (split) of the records returned
 
-        ' An empty cache means no records were returned. Records stays Nothing, the error flag
-        ' stays False, and the wait is released.
+        ' An empty cache means no records were returned. Records stays Nothing, any status but
+        ' "03" is a DB error with strInfo as the message, and the wait is released.
         If strRecords(LBound(strRecords)) Is Nothing Then
             'no records
+            If MH.strStatus <> "03" Then
+                hadDBError = True
+                holdDBError = strInfo
+            End If
             EntryPoint.IsProcessing = False
             Exit Sub
         End If
@@ -678,6 +682,10 @@ Public NotInheritable Class GlobalServerCalls
 
         If strRecords(LBound(strRecords)) Is Nothing Then
             'no records
+            If MH.strStatus <> "03" Then
+                hadDBError = True
+                holdDBError = strInfo
+            End If
             EntryPoint.IsProcessing = False
             Exit Sub
         End If

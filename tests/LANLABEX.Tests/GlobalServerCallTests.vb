@@ -37,11 +37,14 @@ Public Class GlobalServerCallTests
             Assert.False(OnUi(Function() GlobalServerCalls.GetProgamOptionRecord(args)))
             Assert.Equal({"X1", "Y2"}, args.Records.Select(Function(r) r.Data.Trim).ToArray())
 
-            ' No records found.
-            Reply("09-04", "01", "04NO RECORDS")
+            ' No records found; an error with none.
+            Reply("09-04", "01", "03")
             Assert.False(OnUi(Function() GlobalServerCalls.GetProgamOptionRecord(args)))
             Assert.Null(args.Records)
             Assert.Equal("", args.DBError)
+            Reply("09-04", "01", "04FILE DOWN")
+            Assert.True(OnUi(Function() GlobalServerCalls.GetProgamOptionRecord(args)))
+            Assert.Equal("FILE DOWN", args.DBError)
 
             Reply("09-04", "01", "02" & record, "04FILE LOCKED")
             Assert.True(OnUi(Function() GlobalServerCalls.GetProgamOptionRecord(args)))
@@ -69,9 +72,12 @@ Public Class GlobalServerCallTests
         Assert.Equal({"000045", "Payroll transfer"}, {args.Records(0).RefNo, args.Records(0).Description})
         Assert.Equal({"00001234"}, args.WarrantNumbers)
 
-        Reply("27-06", "01", "04NO RECORDS")
+        Reply("27-06", "01", "03")
         Assert.False(OnUi(Function() GlobalServerCalls.GetGLHeaderRecords(args)))
         Assert.Null(args.Records)
+        Reply("27-06", "01", "04GL FILE DOWN")
+        Assert.True(OnUi(Function() GlobalServerCalls.GetGLHeaderRecords(args)))
+        Assert.Equal("GL FILE DOWN", args.DBError)
 
         NoReply("27-06")
         Assert.False(OnUi(Function() GlobalServerCalls.GetGLHeaderRecords(args)))
