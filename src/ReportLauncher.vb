@@ -4,14 +4,14 @@ Imports TELTANORSystem.TELTANORNetBase
 
 
 ''' <summary>
-''' Every member is Shared, so all callers share one pending request, one result object and one job
-''' script buffer.
+''' Every member is Shared, so all callers share one pending request and one job script buffer.
+''' Each request returns its own result object.
 ''' </summary>
 Public Class ReportLauncher
 
     ''' <summary>
-    ''' Starts with two empty slots and grows as reply packets arrive. Slots that are never filled
-    ''' stay Nothing.
+    ''' Starts with two empty slots at each request and grows as reply packets arrive. Slots that
+    ''' are never filled stay Nothing.
     ''' </summary>
     Public Shared holdJobScript(1) As String
     Private Shared holdLaunchedReportsDictionary As New Dictionary(Of ReportRequest, VirtualReportForm)
@@ -36,7 +36,6 @@ Public Class ReportLauncher
                                          ByVal Spec As IReportRequestParms) As ReportLauncher.ReportRequestResponse
 
         'launch report for passed report request
-        holdRequestReportResult = New ReportRequestResponse()
         Dim ts As String
         ts = Spec.ToString()
         ' Waits for any request already in flight before claiming the shared flag. This flag is
@@ -45,6 +44,10 @@ Public Class ReportLauncher
             Application.DoEvents()
         End While
         EntryPoint.IsProcessing = True
+        holdRequestReportResult = New ReportRequestResponse()
+        Dim thisRequestResult As ReportRequestResponse = holdRequestReportResult
+        ReDim holdJobScript(1)
+        intJobScriptEntries = 0
         EntryPoint.RFSCB.Caching = MySocketCallBack.CACHING_MODE.NO_CACHING
         EntryPoint.RFSCB.ResetRecords()
         ' Handlers are attached before the command is sent so an early reply is not lost.
@@ -61,7 +64,7 @@ Public Class ReportLauncher
                                                                                                            ts))
 
         ' Ends only when ProcessRequestReport sets IsProcessing to False, on an error status, a
-        ' job reply or an exception.
+        ' job reply or an exception, or HandleTimeout does on a time-out.
         While EntryPoint.IsProcessing
             Application.DoEvents()
         End While
@@ -78,10 +81,10 @@ Public Class ReportLauncher
             ' Joins every slot in order. Unfilled slots are Nothing and append nothing. Each line
             ' already ends with a newline, except a "PACT" line, which runs into the next one.
             If Not IsNothing(ReportLauncher.holdJobScript) Then
-                holdRequestReportResult.JobScriptInfo = New System.Text.StringBuilder
+                thisRequestResult.JobScriptInfo = New System.Text.StringBuilder
                 Dim i As Integer
                 For i = 0 To UBound(ReportLauncher.holdJobScript)
-                    holdRequestReportResult.JobScriptInfo.Append(ReportLauncher.holdJobScript(i))
+                    thisRequestResult.JobScriptInfo.Append(ReportLauncher.holdJobScript(i))
                 Next
             End If
 
@@ -90,7 +93,7 @@ Public Class ReportLauncher
         End Try
 
 
-        Return holdRequestReportResult
+        Return thisRequestResult
     End Function
     ''' <summary>
     ''' Reply callback. Records the outcome in holdRequestReportResult and appends the packet text
@@ -279,8 +282,8 @@ Public Class ReportLauncher
 
 
     ''' <summary>
-    ''' Detaches both reply handlers so late packets are ignored. Each removal has its own Try so
-    ''' one failure does not skip the other.
+    ''' Detaches both reply handlers so late packets are ignored, then releases the wait. Each
+    ''' removal has its own Try so one failure does not skip the other.
     ''' </summary>
     Private Shared Sub HandleTimeout(ByVal sender As Object)
         Try
@@ -293,6 +296,7 @@ Public Class ReportLauncher
         Catch ex As Exception
 
         End Try
+        EntryPoint.IsProcessing = False
     End Sub
 
     ''' <summary>

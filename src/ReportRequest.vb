@@ -238,10 +238,11 @@ Public Class ReportRequest
     Overloads Function Equals(ByVal other As ReportRequest) As Boolean _
                             Implements IEquatable(Of ReportRequest).Equals
         ' Requests are equal when their report names match, whatever their files or groups. VB
-        ' string comparison treats Nothing and "" as equal here.
-        Return (Me.RepName = other.RepName)
+        ' string comparison treats Nothing and "" as equal here. No request equals Nothing.
+        Return other IsNot Nothing AndAlso (Me.RepName = other.RepName)
     End Function
     Overloads Shared Operator =(ByVal a As ReportRequest, ByVal b As ReportRequest) As Boolean
+        If a Is Nothing Then Return b Is Nothing
         Return a.Equals(b) ' will use the above operator= override
     End Operator
     Overloads Shared Operator <>(ByVal a As ReportRequest, ByVal b As ReportRequest) As Boolean

@@ -94,16 +94,18 @@ Namespace TELTANORNetBase
         ''' The job sequencer: a request (Group 1-8, RepName 17-26) with no group is refused with
         ''' status 02 on 01/01; one with no report name gets a blank job number; any other gets the
         ''' number after the one in jobseq.txt. Job numbers are answered as command 03, option 00.
+        ''' Without jobseq.txt the job sequencer is down: no answer.
         ''' </summary>
         Private Function JobSequencer(ByVal command As ServerCommandInfo) As List(Of String())
             If command.strCmd <> "03" OrElse command.strOption <> "01" Then Return Nothing
+            Dim seq() As String = StandInData.ReadLines("jobseq.txt")
+            If seq Is Nothing Then Return Nothing
             Dim request As String = If(command.strMessage, "")
             If Trim(Mid(request, 1, 8)) = "" Then Return New List(Of String()) From {New String() {"01", "01", "02", "Job group missing"}}
             Dim jobNumber As String = Space(6)
             If Trim(Mid(request, 17, 10)) <> "" Then
                 Dim last As Integer = 0
-                Dim seq() As String = StandInData.ReadLines("jobseq.txt")
-                If seq IsNot Nothing AndAlso seq.Length > 0 Then Integer.TryParse(seq(0), last)
+                If seq.Length > 0 Then Integer.TryParse(seq(0), last)
                 jobNumber = (last + 1).ToString("000000")
                 System.IO.File.WriteAllText(StandInData.DataFile("jobseq.txt"), jobNumber & Environment.NewLine)
             End If

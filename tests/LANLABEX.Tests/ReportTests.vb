@@ -32,12 +32,39 @@ Public Class ReportTests
     End Sub
 
     <Fact>
-    Public Sub TheJobSequencersRefusalsAreReportedAsFailures()
+    Public Sub TheJobSequencersRefusalsAndSilenceAreReportedAsFailures()
         Start()
         Dim noName As New ReportRequest With {.RepName = ""}
         Assert.Equal("Report request failed. (Error launching Job!)", OnUi(Function() ReportLauncher.RequestReport(EntryPoint.RFSocketProxy, noName).ToString))
         Dim noGroup As New ReportRequest With {.RepName = "TP0100", .Group = ""}
         Assert.Equal("Report request failed. (Job group missing)", OnUi(Function() ReportLauncher.RequestReport(EntryPoint.RFSocketProxy, noGroup).ToString))
+
+        ' The job sequencer is down: the time-out ends the wait.
+        Dim jobseq As String = Path.Combine(DataFolder, "jobseq.txt")
+        Dim last() As String = File.ReadAllLines(jobseq)
+        File.Delete(jobseq)
+        Try
+            Dim pending As IAsyncResult = EntryPoint.MainForm.BeginInvoke(New Func(Of String)(Function() ReportLauncher.RequestReport(EntryPoint.RFSocketProxy, New ReportRequest With {.RepName = "TP0100"}).ToString))
+            Assert.True(pending.AsyncWaitHandle.WaitOne(10000))
+            Assert.Equal("Unexpected error in processing report request", EntryPoint.MainForm.EndInvoke(pending))
+        Finally
+            File.WriteAllLines(jobseq, last)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EachRequestGetsOnlyItsOwnJobScript()
+        Start()
+        Dim request As New ReportRequest With {.RepName = "TP0100"}
+        Dim dataType As String = EntryPoint.RFSocketProxy.ServerDataType
+        Try
+            EntryPoint.RFSocketProxy.ServerDataType = "QDBI"
+            OnUi(Function() ReportLauncher.RequestReport(EntryPoint.RFSocketProxy, request))
+            Dim expected As String = " " & (LastJobNumber() + 1).ToString("000000") & Environment.NewLine
+            Assert.Equal(expected, OnUi(Function() ReportLauncher.RequestReport(EntryPoint.RFSocketProxy, request).JobScriptInfo.ToString))
+        Finally
+            EntryPoint.RFSocketProxy.ServerDataType = dataType
+        End Try
     End Sub
 
     <Fact>
@@ -85,6 +112,9 @@ Public Class ReportTests
             Assert.Equal("Listing", request.RepDescription)
             Assert.Equal("A", request.ModID)
             Assert.Equal("jobwar", request.Group)
+            ' No request equals the Nothing that Parse gives for no arguments; Nothing equals Nothing.
+            Assert.True(request <> ReportRequest.Parse(Nothing))
+            Assert.True(ReportRequest.Parse(Nothing) = ReportRequest.Parse({}))
         Finally
             TELTANORGlobal.CmdLineDictionary = saved
         End Try
