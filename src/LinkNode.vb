@@ -191,7 +191,7 @@ Public Class LinkNode
     'Methods
     Public Shared Function ShouldLinkNodeBeDisplayed(ByVal theLN As LinkNode) As Boolean
         ' A node is shown only when it has a master file ID and its access flag is not "O".
-        If theLN.MasterFileID.Length > 0 Then
+        If Trim(theLN.MasterFileID).Length > 0 Then
             If Not theLN.AccessFlag = "O" Then
                 Return True
             End If

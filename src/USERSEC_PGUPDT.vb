@@ -11,7 +11,7 @@ Partial Public NotInheritable Class UserSecurityManager
         Private Shared holdDescFormat As Integer = 0
         Private Shared holdDescPlacement As Integer = 0
         Private Shared holdCode As String = "  "
-        Private Shared holdIncludeCredits As Boolean = False
+        Private Shared holdIncludeCredits As Boolean = True
         Private Shared holdDisableNew As Boolean = False
         Private Shared holdDescPreset As Integer = 0
 

@@ -26,7 +26,7 @@ Partial Public NotInheritable Class UserSecurityManager
             If String.IsNullOrEmpty(Trim(str)) Then Return
             Try
                 If Mid(str, 1, 1) = "Y" Then
-                    holdAccess = False
+                    holdAccess = True
                 End If
                 Try
                     ' Position 2 is a single digit from 0 to 9. A space or non-digit fails

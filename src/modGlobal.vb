@@ -753,7 +753,7 @@ Module modGlobal
 
         For intLoopIndex = LBound(RecordBuffers) To UBound(RecordBuffers)
             intMyLenRet = 1
-            intLoopIndex1 = CInt(RecordBuffers(intLoopIndex).Length / RecordLen)
+            intLoopIndex1 = CInt(Len(RecordBuffers(intLoopIndex)) / RecordLen)
             For intLoopIndex1 = 0 To intLoopIndex1 - 1
                 If IsNothing(RecordBuffers(intLoopIndex)) = False Then
                     If Not RecordBuffers(intLoopIndex).Trim = "" Then

@@ -128,4 +128,14 @@ Public Class MainWindowTests
         Assert.Single(starts.GetInvocationList())
     End Sub
 
+    <Fact>
+    Public Sub ADisposedMainWindowReleasesItsControls()
+        Start()
+        Assert.True(OnUi(Function()
+                             Dim other As New frmMain()
+                             other.Dispose()
+                             Return other.IsDisposed AndAlso other.tsMain.IsDisposed
+                         End Function))
+    End Sub
+
 End Class

@@ -49,6 +49,8 @@ Public Class RuleTests
         Next
         Assert.Equal({"03:A+B", "04:"}, completed.ToArray())
         Assert.Empty(passed)
+        ' The cache's buffers are split into records; an empty slot gives none.
+        Assert.Equal({"ABC", "DEF"}, SplitRecords({Nothing, "ABCDEF"}, 3))
 
         Dim passing As New MySocketCallBack()
         AddHandler passing.NotifyProcessCommand, AddressOf Passed_
