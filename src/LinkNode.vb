@@ -226,7 +226,7 @@ Public Class LinkNode
                 .holdModuleTaskFlag = buffer.Substring(77, 1)
                 .holdModuleTaskName = buffer.Substring(78, 10)
                 .holdAccessFlag = buffer.Substring(88, 1)
-                ' The merge-rights checks must come after the access flag is read at 219.
+                ' The merge-rights checks must come after the access flag is read above.
                 ' Otherwise the flag read from the buffer would overwrite the "X".
                 If result.holdMasterFileID = "PG03" Then
                     If UserSecurityManager.USERSEC_PG02xx.SingleCanMergeTransactions = False Then
@@ -389,7 +389,7 @@ Public Class LinkNode
             .RecordType = RecordType
             .MasterFileID = MasterFileID
             ' Setting Description resets Text and Name from the trimmed description, so the Text
-            ' copied at 366 is replaced here.
+            ' copied above is replaced here.
             .Description = Description
             .Version = Version
             .Category1 = Category1
