@@ -192,7 +192,7 @@ Module EntryPoint
         MainForm = New frmMain
 
         'Register mainform
-        TELTANORClass.RegisterMainForm(CType(MainForm, Form))
+        TELTANORClass.RegisterMainForm(MainForm)
 
         'Register terminator
         RegisterTerminator(MainForm)

@@ -35,11 +35,11 @@ Partial Public MustInherit Class VirtualReportForm
 
     Private Sub New()
         ' Every constructor ends here, so the caller, link node and request are set in one place.
-        Me.New(Nothing, CType(Nothing, LinkNode), CType(Nothing, ReportRequest))
+        Me.New(Nothing, Nothing, Nothing)
     End Sub
 
     Public Sub New(sender As Object, reportReq As ReportRequest)
-        Me.New(sender, CType(Nothing, LinkNode), reportReq)
+        Me.New(sender, Nothing, reportReq)
     End Sub
 
     Public Sub New(sender As Object, refNode As LinkNode, reportReq As ReportRequest)
