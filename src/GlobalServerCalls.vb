@@ -600,12 +600,12 @@ Public NotInheritable Class GlobalServerCalls
                 Case "03"
                     ' Each split record is cut to the structure size for the current
                     ' ServerDataType before parsing, so any trailing characters are ignored.
-                    Dim LLN06 As Integer = TELTANORSystem.Databases.GLDSYS.PROGRAM_OPTION.GetSize(EntryPoint.GLSocketProxy.ServerDataType)
+                    Dim recordSize As Integer = TELTANORSystem.Databases.GLDSYS.PROGRAM_OPTION.GetSize(EntryPoint.GLSocketProxy.ServerDataType)
                     ReDim holdProgOptionRecs(UBound(strFinalRecords))
                     For i As Integer = 0 To UBound(strFinalRecords)        'the entire group of records has been collected
                         numOfRecsReturned += 1
                         Dim loadrecord As New TELTANORSystem.Databases.GLDSYS.PROGRAM_OPTION
-                        loadrecord = loadrecord.FromString(Mid(strFinalRecords(i), 1, LLN06), EntryPoint.GLSocketProxy.ServerDataType)
+                        loadrecord = loadrecord.FromString(Mid(strFinalRecords(i), 1, recordSize), EntryPoint.GLSocketProxy.ServerDataType)
                         holdProgOptionRecs(numOfRecsReturned) = loadrecord
                     Next
                 Case "04"
@@ -695,7 +695,7 @@ Public NotInheritable Class GlobalServerCalls
 
             Select Case MH.strStatus
                 Case "03"
-                    Dim LLN06 As Integer = TELTANORSystem.Databases.GLDSYS.D_GL_HEADER.GetSize(EntryPoint.GLSocketProxy.ServerDataType)
+                    Dim recordSize As Integer = TELTANORSystem.Databases.GLDSYS.D_GL_HEADER.GetSize(EntryPoint.GLSocketProxy.ServerDataType)
                     ReDim holdGLHeaderRecs(UBound(strFinalRecords))
                     ' The warrant array is sized to match the header array so that the indexes
                     ' line up.
@@ -703,7 +703,7 @@ Public NotInheritable Class GlobalServerCalls
                     For i As Integer = 0 To UBound(strFinalRecords)        'the entire group of records has been collected
                         numOfRecsReturned += 1
                         Dim loadrecord As New TELTANORSystem.Databases.GLDSYS.D_GL_HEADER
-                        loadrecord = loadrecord.FromString(Mid(strFinalRecords(i), 1, LLN06), EntryPoint.GLSocketProxy.ServerDataType)
+                        loadrecord = loadrecord.FromString(Mid(strFinalRecords(i), 1, recordSize), EntryPoint.GLSocketProxy.ServerDataType)
                         holdGLHeaderRecs(numOfRecsReturned) = loadrecord
                         ' The warrant number is the last 8 characters of each record. For example,
                         ' with a record size of 200 it is read from positions 193-200.

@@ -251,12 +251,12 @@ Public Class ReportLauncher
             End If
         Next
 
-        Dim ZF As VirtualReportForm = GetReportForm(sender, refNode, RReq)
-        If ZF Is Nothing Then Return Nothing
-        CurrLaunchedReportsDictionary.Add(RReq, ZF)
-        AddHandler ZF.FormClosed, Sub() CurrLaunchedReportsDictionary.Remove(RReq)
-        ZF.ShowForm(sender)
-        Return ZF
+        Dim reportForm As VirtualReportForm = GetReportForm(sender, refNode, RReq)
+        If reportForm Is Nothing Then Return Nothing
+        CurrLaunchedReportsDictionary.Add(RReq, reportForm)
+        AddHandler reportForm.FormClosed, Sub() CurrLaunchedReportsDictionary.Remove(RReq)
+        reportForm.ShowForm(sender)
+        Return reportForm
     End Function
 
 
@@ -268,16 +268,16 @@ Public Class ReportLauncher
 
         ' A null request returns Nothing before RepName is read.
         If RReq Is Nothing Then Return Nothing
-        Dim ZF As VirtualReportForm = Nothing
+        Dim reportForm As VirtualReportForm = Nothing
 
         Select Case RReq.RepName.ToUpper
             Case "TP0100"
-                ZF = New frmTP0100(sender, refNode, RReq)
+                reportForm = New frmTP0100(sender, refNode, RReq)
             Case Else
 
         End Select
 
-        Return ZF
+        Return reportForm
     End Function
 
 

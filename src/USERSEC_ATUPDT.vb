@@ -14,7 +14,7 @@ Partial Public NotInheritable Class UserSecurityManager
         ''' default.
         ''' </summary>
         Private Shared holdAccess As Boolean = True
-        Private Shared holdMutliDist As Boolean = False
+        Private Shared holdMultiDist As Boolean = False
         Private Shared holdJournalApp As Boolean = True
         Private Shared holdCashDepApp As Boolean = True
         Private Shared holdCashTransTF As Boolean = True
@@ -62,7 +62,7 @@ Partial Public NotInheritable Class UserSecurityManager
                     holdAccess = False
                 End If
                 If Mid(str, 2, 1) = "1" Then
-                    holdMutliDist = True
+                    holdMultiDist = True
                 End If
                 If Mid(str, 3, 1) = "N" Then
                     holdJournalApp = False
@@ -103,7 +103,7 @@ Partial Public NotInheritable Class UserSecurityManager
 
         Public Shared ReadOnly Property HasMultiDistAccess() As Boolean
             Get
-                Return holdMutliDist
+                Return holdMultiDist
             End Get
         End Property
 
