@@ -337,9 +337,6 @@ Module EntryPoint
     Private Sub XDSCB_DoneGettingMF(ByVal sender As Object) Handles XDSCB.DoneGettingMF
 
         'Local Variable Declaration
-        Dim intNumberOfMF As Integer = 1 'Load the number of master files need to be requested
-        Dim intCurrentMF As Integer = 0
-        Dim intPercent As Integer = 0
         Dim Parms As New Dictionary(Of String, Object)
 
         'GL district
@@ -386,9 +383,6 @@ Module EntryPoint
 
         ' The table is stored even when flagging failed part way through.
         DistrictRecord.GLDistrictDataSet = datSQAD
-
-        intCurrentMF += 1
-        intPercent = CInt((intCurrentMF / intNumberOfMF) * 100)
 
         ' The flag is set last so that main continues only after GLDistrictDataSet has been
         ' assigned.

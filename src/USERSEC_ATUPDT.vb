@@ -38,7 +38,6 @@ Partial Public NotInheritable Class UserSecurityManager
             ' five approval flags are cleared whatever ATUPDT said. This must run after FromString
             ' so it can override it. The payroll flags are not touched here.
             holdBuffer2 = TELTANORSystem.TELTANORNetBase.TELTANORClass.ProcessRequestForUSERSEC(holdID2, 1, 70).PadRight(60, " ")
-            Dim showAttachs As Boolean = False
             If Mid(holdBuffer2, 1, 1) <> "Y" Then
                 holdJournalApp = False
                 holdCashDepApp = False

@@ -296,7 +296,6 @@ Public Class frmMain
     Private Sub HandleLinkNodeDblClick(ByVal LN As LinkNode)
         EnableDisableFields(LN)
         If LN Is Nothing Then Exit Sub
-        Dim ctlname As String = Trim(LN.ModuleTaskName) & "<>" & LN.ModuleTaskFlag
         If LN.ModuleTaskFlag.Trim() = "" Then Exit Sub
         Dim district As String = DistrictRecord.DisplayDistrict(CurrentDistrict, CurrentYear)
         CoreRoutines.SetupFormCaption(Me, LN.Text, district)

@@ -748,7 +748,6 @@ Module modGlobal
         Dim intLoopIndex1 As Integer
         Dim intArrayIndex As Integer = 0
         Dim intMyLenRet As Integer
-        Dim strReturnedRecord As String
         Dim astrRecords() As String = Nothing
 
         For intLoopIndex = LBound(RecordBuffers) To UBound(RecordBuffers)
@@ -759,7 +758,6 @@ Module modGlobal
                     If Not RecordBuffers(intLoopIndex).Trim = "" Then
                         intArrayIndex = intArrayIndex + 1
                         ReDim Preserve astrRecords(intArrayIndex - 1)
-                        strReturnedRecord = Mid(RecordBuffers(intLoopIndex), intMyLenRet, RecordLen)
                         astrRecords(intArrayIndex - 1) = Mid(RecordBuffers(intLoopIndex), intMyLenRet, RecordLen)
                         intMyLenRet = intMyLenRet + RecordLen
                     End If
@@ -974,12 +972,7 @@ Module modGlobal
     End Sub
 
     Friend Sub LoadGridAccountClass(ByRef acctClassCtrl As TELTANORAccountClass)
-        Dim tempacct2 As TELTANORAccountClass
-
         Try
-
-
-            tempacct2 = acctClassCtrl
 
 
             'see if there are any accounts (from class structure - which gets its list of accounts at program startup)
@@ -988,9 +981,7 @@ Module modGlobal
             'pass accounts to the account class so user can see alphabetical list so it can be confirmed
             'that account has not already been entered by the user.  Otherwise a duplicate account will end
             'up in the database making queries difficult
-            tempacct2.LoadList(__mruAccounts.ToArray)
-
-            tempacct2 = Nothing
+            acctClassCtrl.LoadList(__mruAccounts.ToArray)
 
 
         Catch ex As Exception
