@@ -20,12 +20,6 @@ Public Class ReportLauncher
     Private Shared holdCurrStatus As String = "00"
 
     Private Shared holdRequestReportResult As ReportLauncher.ReportRequestResponse
-    Private Shared c As Int32
-    Private Shared flagC As Int32 = 0
-    Private Shared checkE As Int32 = 0
-    Private Shared bucketPreStart As Boolean = False
-    Private Shared bucketStart As Boolean = False
-    Private Shared flagB As Int32 = 0
     Private Shared intJobScriptEntries As Int32
     ''' <summary>
     ''' Blocks the caller until a reply callback clears EntryPoint.IsProcessing.
@@ -154,12 +148,6 @@ Public Class ReportLauncher
 
                     End Select
             End Select
-            flagC = 0
-            c = 0
-            checkE = 0
-            bucketPreStart = False
-            bucketStart = False
-            flagB = 0
             ' A sender that is not a TELTANORSocketProxy throws here. The Catch below then ends
             ' the wait.
             Dim sourceSocket As TELTANORSocketProxy = CType(sender, TELTANORSocketProxy)
